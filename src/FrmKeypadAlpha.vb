@@ -215,7 +215,7 @@ Public Class frmKeypadAlpha
         End Set
     End Property
     Private Sub butKeypad_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
-        Handles butDelete.Click, but37.Click, but16.Click, but17.Click, but22.Click, but45.Click, but20.Click, but19.Click, but24.Click, but25.Click, but27.Click, but26.Click, but31.Click, but30.Click, but34.Click, but35.Click, but33.Click, but32.Click, but40.Click, but41.Click, but39.Click, but38.Click, but58.Click, but57.Click, but62.Click, but63.Click, but60.Click, but61.Click, but66.Click, but64.Click, but65.Click, but36.Click, but49.Click, but48.Click, but51.Click, but50.Click, but53.Click, but52.Click, but42.Click, but47.Click, but46.Click, butEnter.Click, but23.Click, but18.Click, but44.Click, but54.Click, butBackspace.Click, butEscape.Click, butTab.Click, but15.Click, but21.Click, but71.Click
+        Handles butDelete.Click, but37.Click, but16.Click, but17.Click, but22.Click, but45.Click, but20.Click, but19.Click, but24.Click, but25.Click, but27.Click, but26.Click, but31.Click, but30.Click, but34.Click, but35.Click, but33.Click, but32.Click, but40.Click, but41.Click, but39.Click, but38.Click, but58.Click, but57.Click, but59.Click, but62.Click, but63.Click, but60.Click, but61.Click, but66.Click, but64.Click, but65.Click, but36.Click, but49.Click, but48.Click, but51.Click, but50.Click, but53.Click, but52.Click, but42.Click, but47.Click, but46.Click, butEnter.Click, but23.Click, but18.Click, but44.Click, but54.Click, butBackspace.Click, butEscape.Click, butTab.Click, but15.Click, but21.Click, but71.Click
         'Handle all form keypad presses
 
         Dim btnSender As Button

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class clsDbKNOCKINGBOX
     ''' <summary>
     ''' Insert KNOCKINGBOX record in database
     ''' </summary>
-    Friend Shared Function Insert(ByVal strfldKnockingBoxRFID As String, ByVal strfldKnockingBoxSex As String, ByVal shtfldKnockingBoxDentition As System.Nullable(Of Short), ByVal strfldKnockingBoxEarTag As String, ByVal strfldKnockingBoxNotes As String, ByVal blnfldKnockingBoxProcessed As Boolean, ByVal strfldNLISException As String, ByVal strfldNLISTestingAction As String, ByVal strfldNLISTestingInstructions As String, ByVal dtfldKnockingBoxDateTime As System.Nullable(Of Date), ByVal decfldKnockingBoxLiveWgt As System.Nullable(Of Decimal)) As Long
+    Friend Shared Function Insert(ByVal strfldKnockingBoxRFID As String, ByVal strfldKnockingBoxSex As String, ByVal shtfldKnockingBoxDentition As System.Nullable(Of Short), ByVal strfldKnockingBoxEarTag As String, ByVal strfldKnockingBoxNotes As String, ByVal blnfldKnockingBoxProcessed As Boolean, ByVal strfldNLISException As String, ByVal strfldNLISTestingAction As String, ByVal strfldNLISTestingInstructions As String, ByVal dtfldKnockingBoxDateTime As System.Nullable(Of Date), Optional ByVal decfldKnockingBoxLiveWgt As System.Nullable(Of Decimal) = Nothing) As Long
 
         Try
             ' VarChar parameters are added without a size, so SqlClient infers each length from
@@ -369,6 +369,76 @@ Partial Friend NotInheritable Class clsDbKNOCKINGBOX
             ' Unlike the other overloads, this one has no Finally block, because the connection is
             ' not disposed here. It stays open, and closing it is up to the caller.
             Throw New System.ApplicationException("clsDbKNOCKINGBOX.Insert: Error inserting record to table ""KNOCKINGBOX"": " & ex.Message, ex)
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' True when the history in KNOCKINGBOX already holds the tag strfldKnockingBoxRFID.
+    ''' </summary>
+    Friend Shared Function CheckRFiD(ByVal strfldKnockingBoxRFID As String) As Boolean
+
+        Try
+            Using scConnection As New SqlClient.SqlConnection(g_strConnectionString)
+                scConnection.Open()
+                Using cmdToExecute As New SqlClient.SqlCommand("SELECT COUNT(*) FROM [KNOCKINGBOX] WHERE [fldKnockingBoxRFID] = @fldKnockingBoxRFID", scConnection)
+                    cmdToExecute.Parameters.Add("@fldKnockingBoxRFID", SqlDbType.VarChar).Value = strfldKnockingBoxRFID
+                    CheckRFiD = CInt(cmdToExecute.ExecuteScalar()) > 0
+                End Using
+                scConnection.Close()
+            End Using
+
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
+        Catch ex As Exception
+            Throw New System.ApplicationException("clsDbKNOCKINGBOX.CheckRFiD: Error reading table ""KNOCKINGBOX"": " & ex.Message, ex)
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Deletes the KNOCKINGBOX records dated before dtfldKnockingBoxDateTime.
+    ''' </summary>
+    Friend Shared Sub Delete(ByVal dtfldKnockingBoxDateTime As Date)
+
+        Try
+            Using scConnection As New SqlClient.SqlConnection(g_strConnectionString)
+                scConnection.Open()
+                Using cmdToExecute As New SqlClient.SqlCommand("DELETE FROM [KNOCKINGBOX] WHERE [fldKnockingBoxDateTime] < @fldKnockingBoxDateTime", scConnection)
+                    cmdToExecute.Parameters.Add("@fldKnockingBoxDateTime", SqlDbType.DateTime).Value = dtfldKnockingBoxDateTime
+                    cmdToExecute.ExecuteNonQuery()
+                End Using
+                scConnection.Close()
+            End Using
+
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
+        Catch ex As Exception
+            Throw New System.ApplicationException("clsDbKNOCKINGBOX.Delete: Error deleting data from table ""KNOCKINGBOX"": " & ex.Message, ex)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' The history shown on the main window: tag, testing action and instructions and time of
+    ''' every KNOCKINGBOX record, newest first, in the table "KNOCKINGBOX".
+    ''' </summary>
+    Friend Shared Function GetDataSetDisplay() As DataSet
+
+        Try
+            Dim strSQL As String = "SELECT [fldKnockingBoxRFID], [fldNLISTestingAction], [fldNLISTestingInstructions], [fldKnockingBoxDateTime] FROM [KNOCKINGBOX] ORDER BY [fldKnockingBoxDateTime] DESC"
+            Using scConnection As New SqlClient.SqlConnection(g_strConnectionString)
+                Using sdaAdapter As New SqlClient.SqlDataAdapter(strSQL, scConnection)
+                    Dim ds As New DataSet
+                    sdaAdapter.Fill(ds, "KNOCKINGBOX")
+                    Return ds
+                End Using
+            End Using
+
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
+        Catch ex As Exception
+            Throw New System.ApplicationException("clsDbKNOCKINGBOX.GetDataSetDisplay: Error retrieving data from table ""KNOCKINGBOX"": " & ex.Message, ex)
         End Try
 
     End Function

@@ -655,4 +655,27 @@ Partial Friend NotInheritable Class clsDbkbRFiDBuffer
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Deletes every record in the "kbRFiDBuffer" table.
+    ''' </summary>
+    Friend Shared Sub Delete()
+        Try
+            Using scConnection As New SqlConnection(mdlStart.g_strConnectionString)
+                scConnection.Open()
+
+                Using scCommand As New SqlCommand("DELETE FROM [kbRFiDBuffer]", scConnection)
+                    scCommand.ExecuteNonQuery()
+                End Using
+
+                scConnection.Close()
+            End Using
+
+        Catch ex As ThreadAbortException
+            Throw
+        Catch ex As Exception
+            Throw New ApplicationException(("clsDbkbRFiDBuffer.Delete: Error deleting records from table ""kbRFiDBuffer"": " _
+                            + ex.Message), ex)
+        End Try
+    End Sub
+
 End Class

@@ -386,7 +386,7 @@ Public Class frmKnockingBoxAuto_SerialNet
             lblSerialTimer.Text = "Serial Timer : " & g_strTimeOut & " secs"
             lblPollingTimer.Text = "Polling Timer : " & g_strPollingTime & " msecs"
 
-            lblIPAddress.Text = "IP Address : " & Advantech.Common.clsNetwork.GetMachineIPAddress()
+            lblIPAddress.Text = "IP Address : " & clsNetwork.GetMachineIPAddress()
             lblComputerName.Text = "Computer Name : " & Environment.MachineName
 
             clsDbKNOCKINGBOX.Delete(Now.AddDays(-1))
@@ -659,6 +659,10 @@ Public Class frmKnockingBoxAuto_SerialNet
             ' This restarts the whole computer, not just the program, after two seconds.
             Process.Start("shutdown", "-r -t 02")
         End If
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
+        Me.Close()
     End Sub
 
     ''' <summary>

@@ -1,0 +1,8 @@
+-- Creates the station's database. The two file paths below are the preset ones that
+-- CreateDatabaseForSingle and CreateDatabaseForEnterprise swap for the configured DBFilePath and
+-- DBLogPath settings.
+CREATE DATABASE [KnockingBox] ON PRIMARY
+( NAME = N'KnockingBox', FILENAME = N'C:\Program Files\Microsoft SQL Server\MSSQL\Data\KnockingBox.mdf' )
+LOG ON
+( NAME = N'KnockingBox_log', FILENAME = N'C:\Program Files\Microsoft SQL Server\MSSQL\Data\KnockingBox_log.ldf' )
+GO
