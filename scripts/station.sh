@@ -34,12 +34,15 @@ Inner() {
         while pgrep -f "mono $strDir/SynoLio.exe" > /dev/null; do sleep 1; done
     else
         local intRc=0
-        LD_PRELOAD="$strPreload" mono "$strXunit" SynoLio.Tests.dll -parallel none -notrait Category=Restart \
-            | tee "$strDir/tests.out" || intRc=1
-        LD_PRELOAD="$strPreload" mono "$strXunit" SynoLio.Tests.dll -parallel none -noappdomain -trait Category=Restart \
-            | tee -a "$strDir/tests.out" || intRc=1
-        awk '/Total:/ { for (i = 1; i <= NF; i++) { if ($i == "Total:") t += $(i+1); if ($i == "Failed:" || $i == "Errors:") f += $(i+1) } }
-             END { printf "%d passed, %d failed\n", t - f, f }' FS='[ ,]+' "$strDir/tests.out"
+        rm -f "$strDir"/tests-*.xml
+        LD_PRELOAD="$strPreload" mono "$strXunit" SynoLio.Tests.dll -noshadow -parallel none -notrait Category=Restart \
+            -xml "$strDir/tests-1.xml" || intRc=1
+        # Restarting tests relaunch this same command; see RestartTests.
+        LD_PRELOAD="$strPreload" mono "$strXunit" SynoLio.Tests.dll -noshadow -parallel none -noappdomain -trait Category=Restart \
+            -xml "$strDir/tests-2.xml" || intRc=1
+        cat "$strDir"/tests-*.xml | grep -o '<assembly [^>]*>' | \
+            awk '{ for (i = 1; i <= NF; i++) { split($i, a, "\""); if (a[1] == "passed=") p += a[2]; if (a[1] == "failed=" || a[1] == "errors=") f += a[2] } }
+                 END { printf "%d passed, %d failed\n", p, f }'
         return $intRc
     fi
 }

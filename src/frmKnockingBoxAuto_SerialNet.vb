@@ -330,6 +330,9 @@ Public Class frmKnockingBoxAuto_SerialNet
         Dim intWarningPort As Integer = CInt(g_strWarningPort)
         Dim strMessage As String
 
+        ' The cycle releases the unit's port while it waits for the tag, so it is initialised
+        ' first.
+        m_objAdam4050.InitialiseAdam4050()
         If blnIsOn = True Then
             m_objAdam4050.SendIO(intWarningPort, True)
             strMessage = "Warning On"
@@ -361,6 +364,8 @@ Public Class frmKnockingBoxAuto_SerialNet
     Private Sub ControlGate(ByVal blnIsOpen As Boolean)
         Dim intGatePort As Integer = CInt(g_strGatePort)
         Try
+            ' The buttons can come while the cycle has released the unit's port.
+            m_objAdam4050.InitialiseAdam4050()
             If blnIsOpen = True Then
                 m_objAdam4050.SendIO(intGatePort, True)
                 lblPrompt.Text() = "Gate Open..."
