@@ -14,11 +14,11 @@ strXunit="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net452/xunit.co
 # Inside the namespace: loopback, the SQL Server stand-in, the device lines, then the station
 # or the tests in folder $2. Everything started here is stopped on the way out.
 Inner() {
-    local strDir=$2
+    strDir=$2
     ip link set lo up
     mkdir -p "$strDir/sqldata"
     mono "$strSqlExe" --port 14330 --data "$strDir/sqldata" > "$strDir/sqlserver.log" 2>&1 &
-    local intSqlPid=$!
+    intSqlPid=$!
     trap 'kill $intSqlPid 2>/dev/null; "$strRoot/stubs/Devices/devices.sh" stop "$strDir"' EXIT
     for intTry in $(seq 1 100); do
         grep -q listening "$strDir/sqlserver.log" && break
@@ -72,7 +72,9 @@ case "$strMode" in
         ;;
     test)
         dotnet build "$strRoot/tests/SynoLio.Tests/SynoLio.Tests.vbproj" -nologo -v q
+        # Each test run starts from the shipped settings and an empty SQL Server.
         rm -rf "$strTestBin/sqldata" "$strTestBin"/*.log
+        cp "$strRoot/src/App.config" "$strTestBin/SynoLio.exe.config"
         unshare -n "$0" inner-test "$strTestBin"
         ;;
     *)

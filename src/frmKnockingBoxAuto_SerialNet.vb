@@ -684,6 +684,9 @@ Public Class frmKnockingBoxAuto_SerialNet
                 Threading.Thread.Sleep(10)
                 Application.DoEvents()
             Loop Until m_blnExitMain = True
+            ' The window was closed while the cycle pumped its messages itself; this ends the
+            ' message loop that Sub Main runs.
+            Application.ExitThread()
         Catch ex As Exception
             Logging("m_tmrStart_Tick - " & ex.Message)
         End Try

@@ -64,7 +64,11 @@ Module mdlStart
             Call CheckFirstTimeRun(False)
         End If
 
-        Application.Run(New frmKnockingBoxAuto_SerialNet)
+        ' The message loop runs without a main form: the window closes while its cycle pumps
+        ' messages itself, and the cycle then ends the loop with Application.ExitThread.
+        Dim frmMain As New frmKnockingBoxAuto_SerialNet
+        frmMain.Show()
+        Application.Run()
     End Sub
 
     ''' <summary>

@@ -88,6 +88,18 @@ Friend Module Station
         thrAnswer.Start()
     End Sub
 
+    ''' <summary>Runs a command of this machine and returns what it printed.</summary>
+    Friend Function RunCommand(ByVal strCommand As String, ByVal strArguments As String) As String
+        Dim psiCommand As New ProcessStartInfo(strCommand, strArguments)
+        psiCommand.UseShellExecute = False
+        psiCommand.RedirectStandardOutput = True
+        Using prcCommand As Process = Process.Start(psiCommand)
+            Dim strOutput As String = prcCommand.StandardOutput.ReadToEnd()
+            prcCommand.WaitForExit()
+            Return strOutput
+        End Using
+    End Function
+
     Friend Function FindForm(ByVal strCaption As String) As Form
         For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If frmOpen.Text = strCaption AndAlso frmOpen.Visible Then

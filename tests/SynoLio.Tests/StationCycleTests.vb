@@ -10,33 +10,30 @@ Public Class StationCycleTests
     Friend Shared Sub RunStation(ByVal actTest As Action(Of frmKnockingBoxAuto_SerialNet, Func(Of String, Boolean)))
         Dim lstPrompts As New List(Of String)
         Dim frm As frmKnockingBoxAuto_SerialNet = Nothing
-        Dim thrUi As New Threading.Thread(Sub()
-                                               frm = New frmKnockingBoxAuto_SerialNet
-                                               AddHandler frm.lblPrompt.TextChanged, Sub()
-                                                                                         SyncLock lstPrompts
-                                                                                             lstPrompts.Add(frm.lblPrompt.Text)
-                                                                                         End SyncLock
-                                                                                     End Sub
-                                               AddHandler frm.FormClosing, Sub() Console.WriteLine("DBG CLOSING")
-                                               AddHandler frm.FormClosed, Sub() Console.WriteLine("DBG CLOSED")
-                                               Application.Run(frm)
-                                               Console.WriteLine("DBG RUN RETURNED")
-                                           End Sub)
+        Dim tskWindow As Threading.Tasks.Task = UiThread.Start(Sub()
+                                                                   frm = New frmKnockingBoxAuto_SerialNet
+                                                                   AddHandler frm.lblPrompt.TextChanged, Sub()
+                                                                                                             SyncLock lstPrompts
+                                                                                                                 lstPrompts.Add(frm.lblPrompt.Text)
+                                                                                                             End SyncLock
+                                                                                                         End Sub
+                                                                   ' As Sub Main runs it.
+                                                                   frm.Show()
+                                                                   Application.Run()
+                                                               End Sub)
         Dim blnPrompted As Func(Of String, Boolean) = Function(strPrompt)
                                                           SyncLock lstPrompts
                                                               Return lstPrompts.Contains(strPrompt)
                                                           End SyncLock
                                                       End Function
-        thrUi.SetApartmentState(Threading.ApartmentState.STA)
-        thrUi.Start()
         Try
             WaitFor(Function() blnPrompted("Waiting for switch..."), "the cycle to start")
             actTest(frm, blnPrompted)
         Finally
-            If thrUi.IsAlive Then
+            If tskWindow.IsCompleted = False AndAlso frm IsNot Nothing AndAlso frm.IsDisposed = False Then
                 frm.BeginInvoke(New Action(AddressOf frm.Close))
-                Console.WriteLine("JOINED=" & thrUi.Join(30000))
             End If
+            Assert.True(tskWindow.Wait(30000), "the window's message loop ends when it closes")
         End Try
     End Sub
 
