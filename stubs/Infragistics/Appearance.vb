@@ -65,15 +65,6 @@ Namespace Infragistics.Win
     ''' </summary>
     Public Class Appearance
 
-        Private m_objBackColor As Color = Color.Empty
-        Private m_objBackColor2 As Color = Color.Empty
-        Private m_objBackGradientStyle As GradientStyle
-        Private m_objBackGradientAlignment As GradientAlignment
-        Private m_objBorderColor As Color = Color.Empty
-        Private m_objForeColor As Color = Color.Empty
-        Private m_strTextHAlign As String = ""
-        Private m_strTextVAlign As String = ""
-        Private m_objTextTrimming As Global.Infragistics.Win.TextTrimming
 
         Private Shared ReadOnly m_strHAlignNames() As String = {"Left", "Center", "Right"}
         Private Shared ReadOnly m_strVAlignNames() As String = {"Top", "Middle", "Bottom"}
@@ -82,109 +73,46 @@ Namespace Infragistics.Win
         ''' Background colour. Color.Empty when not set.
         ''' </summary>
         Public Property BackColor As Color
-            Get
-                Return m_objBackColor
-            End Get
-            Set(ByVal value As Color)
-                m_objBackColor = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Second colour of a background gradient. Only stored.
         ''' </summary>
         Public Property BackColor2 As Color
-            Get
-                Return m_objBackColor2
-            End Get
-            Set(ByVal value As Color)
-                m_objBackColor2 = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Direction of the background gradient. Only stored.
         ''' </summary>
         Public Property BackGradientStyle As GradientStyle
-            Get
-                Return m_objBackGradientStyle
-            End Get
-            Set(ByVal value As GradientStyle)
-                m_objBackGradientStyle = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' What the background gradient is stretched over. Only stored.
         ''' </summary>
         Public Property BackGradientAlignment As GradientAlignment
-            Get
-                Return m_objBackGradientAlignment
-            End Get
-            Set(ByVal value As GradientAlignment)
-                m_objBackGradientAlignment = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Border colour. Only stored.
         ''' </summary>
         Public Property BorderColor As Color
-            Get
-                Return m_objBorderColor
-            End Get
-            Set(ByVal value As Color)
-                m_objBorderColor = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Text colour. Only stored.
         ''' </summary>
         Public Property ForeColor As Color
-            Get
-                Return m_objForeColor
-            End Get
-            Set(ByVal value As Color)
-                m_objForeColor = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Horizontal text alignment: "Left", "Center" or "Right". Empty when not set.
         ''' </summary>
-        Public Property TextHAlignAsString As String
-            Get
-                Return m_strTextHAlign
-            End Get
-            Set(ByVal value As String)
-                m_strTextHAlign = value
-            End Set
-        End Property
+        Public Property TextHAlignAsString As String = ""
 
         ''' <summary>
         ''' Vertical text alignment: "Top", "Middle" or "Bottom". Empty when not set.
         ''' </summary>
-        Public Property TextVAlignAsString As String
-            Get
-                Return m_strTextVAlign
-            End Get
-            Set(ByVal value As String)
-                m_strTextVAlign = value
-            End Set
-        End Property
+        Public Property TextVAlignAsString As String = ""
 
         ''' <summary>
         ''' How text that does not fit is cut. Only stored.
         ''' </summary>
         Public Property TextTrimming As Global.Infragistics.Win.TextTrimming
-            Get
-                Return m_objTextTrimming
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.TextTrimming)
-                m_objTextTrimming = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' The text alignment as a ContentAlignment. An empty or unknown horizontal part means
@@ -192,8 +120,8 @@ Namespace Infragistics.Win
         ''' </summary>
         ''' <param name="strDefaultVAlign">"Top", "Middle" or "Bottom".</param>
         Friend Function GetContentAlignment(ByVal strDefaultVAlign As String) As ContentAlignment
-            Dim intColumn As Integer = Math.Max(0, FindName(m_strHAlignNames, m_strTextHAlign))
-            Dim intRow As Integer = FindName(m_strVAlignNames, m_strTextVAlign)
+            Dim intColumn As Integer = Math.Max(0, FindName(m_strHAlignNames, TextHAlignAsString))
+            Dim intRow As Integer = FindName(m_strVAlignNames, TextVAlignAsString)
             If intRow < 0 Then intRow = Math.Max(0, FindName(m_strVAlignNames, strDefaultVAlign))
             ' ContentAlignment is a bit field: TopLeft = 1, TopCenter = 2, TopRight = 4, and each row
             ' down is four bits higher (MiddleLeft = 16, BottomLeft = 256).

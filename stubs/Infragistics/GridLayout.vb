@@ -16,12 +16,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Private ReadOnly m_objGroupByBox As New GroupByBoxSettings
         Private ReadOnly m_objBands As GridBandList
         Private m_objAppearance As Global.Infragistics.Win.Appearance
-        Private m_objBorderStyle As UIElementBorderStyle
-        Private m_objCaptionVisible As DefaultableBoolean
-        Private m_intMaxColScrollRegions As Integer
-        Private m_intMaxRowScrollRegions As Integer
-        Private m_objScrollBounds As Global.Infragistics.Win.UltraWinGrid.ScrollBounds
-        Private m_objScrollStyle As Global.Infragistics.Win.UltraWinGrid.ScrollStyle
 
         ''' <summary>
         ''' Creates the layout of objGrid.
@@ -52,25 +46,11 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Border style of the grid. Only stored.
         ''' </summary>
         Public Property BorderStyle As UIElementBorderStyle
-            Get
-                Return m_objBorderStyle
-            End Get
-            Set(ByVal value As UIElementBorderStyle)
-                m_objBorderStyle = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Whether a caption shows above the grid. Only stored; the DataGridView has no caption.
         ''' </summary>
         Public Property CaptionVisible As DefaultableBoolean
-            Get
-                Return m_objCaptionVisible
-            End Get
-            Set(ByVal value As DefaultableBoolean)
-                m_objCaptionVisible = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Settings of the group-by box. Only stored; the DataGridView has no group-by box.
@@ -85,25 +65,11 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Most column scroll regions the user can make. Only stored.
         ''' </summary>
         Public Property MaxColScrollRegions As Integer
-            Get
-                Return m_intMaxColScrollRegions
-            End Get
-            Set(ByVal value As Integer)
-                m_intMaxColScrollRegions = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Most row scroll regions the user can make. Only stored.
         ''' </summary>
         Public Property MaxRowScrollRegions As Integer
-            Get
-                Return m_intMaxRowScrollRegions
-            End Get
-            Set(ByVal value As Integer)
-                m_intMaxRowScrollRegions = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Settings that apply to all rows, cells and headers of the grid.
@@ -118,25 +84,11 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' How far the grid can scroll. Only stored.
         ''' </summary>
         Public Property ScrollBounds As Global.Infragistics.Win.UltraWinGrid.ScrollBounds
-            Get
-                Return m_objScrollBounds
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.UltraWinGrid.ScrollBounds)
-                m_objScrollBounds = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' How the grid redraws while scrolling. Only stored.
         ''' </summary>
         Public Property ScrollStyle As Global.Infragistics.Win.UltraWinGrid.ScrollStyle
-            Get
-                Return m_objScrollStyle
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.UltraWinGrid.ScrollStyle)
-                m_objScrollStyle = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' The grid's bands. Band 0 is the bound table.
@@ -154,58 +106,26 @@ Namespace Infragistics.Win.UltraWinGrid
     ''' </summary>
     Public Class GroupByBoxSettings
 
-        Private m_objAppearance As Global.Infragistics.Win.Appearance
-        Private m_objBandLabelAppearance As Global.Infragistics.Win.Appearance
-        Private m_objBorderStyle As UIElementBorderStyle
-        Private m_objPromptAppearance As Global.Infragistics.Win.Appearance
 
         ''' <summary>
         ''' Appearance of the box. Only stored.
         ''' </summary>
         Public Property Appearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the band labels in the box. Only stored.
         ''' </summary>
         Public Property BandLabelAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objBandLabelAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objBandLabelAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Border style of the box. Only stored.
         ''' </summary>
         Public Property BorderStyle As UIElementBorderStyle
-            Get
-                Return m_objBorderStyle
-            End Get
-            Set(ByVal value As UIElementBorderStyle)
-                m_objBorderStyle = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the prompt text in the box. Only stored.
         ''' </summary>
         Public Property PromptAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objPromptAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objPromptAppearance = value
-            End Set
-        End Property
 
     End Class
 
@@ -216,21 +136,8 @@ Namespace Infragistics.Win.UltraWinGrid
     Public Class GridOverride
 
         Private ReadOnly m_objGrid As UltraGrid
-        Private m_objActiveCellAppearance As Global.Infragistics.Win.Appearance
-        Private m_objActiveRowAppearance As Global.Infragistics.Win.Appearance
-        Private m_objBorderStyleCell As UIElementBorderStyle
-        Private m_objBorderStyleRow As UIElementBorderStyle
-        Private m_objCardAreaAppearance As Global.Infragistics.Win.Appearance
-        Private m_objCellAppearance As Global.Infragistics.Win.Appearance
-        Private m_objCellClickAction As Global.Infragistics.Win.UltraWinGrid.CellClickAction
-        Private m_intCellPadding As Integer
-        Private m_objGroupByRowAppearance As Global.Infragistics.Win.Appearance
         Private m_objHeaderAppearance As Global.Infragistics.Win.Appearance
-        Private m_objHeaderClickAction As Global.Infragistics.Win.UltraWinGrid.HeaderClickAction
-        Private m_objHeaderStyle As Global.Infragistics.Win.HeaderStyle
-        Private m_objRowAppearance As Global.Infragistics.Win.Appearance
         Private m_objRowSelectors As DefaultableBoolean
-        Private m_objTemplateAddRowAppearance As Global.Infragistics.Win.Appearance
 
         ''' <summary>
         ''' Creates the override settings of objGrid.
@@ -243,109 +150,46 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Appearance of the active cell. Only stored.
         ''' </summary>
         Public Property ActiveCellAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objActiveCellAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objActiveCellAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the active row. Only stored.
         ''' </summary>
         Public Property ActiveRowAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objActiveRowAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objActiveRowAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Border style of the cells. Only stored.
         ''' </summary>
         Public Property BorderStyleCell As UIElementBorderStyle
-            Get
-                Return m_objBorderStyleCell
-            End Get
-            Set(ByVal value As UIElementBorderStyle)
-                m_objBorderStyleCell = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Border style of the rows. Only stored.
         ''' </summary>
         Public Property BorderStyleRow As UIElementBorderStyle
-            Get
-                Return m_objBorderStyleRow
-            End Get
-            Set(ByVal value As UIElementBorderStyle)
-                m_objBorderStyleRow = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the card area. Only stored.
         ''' </summary>
         Public Property CardAreaAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objCardAreaAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objCardAreaAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the cells. Only stored.
         ''' </summary>
         Public Property CellAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objCellAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objCellAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' What a click on a cell does. Only stored.
         ''' </summary>
         Public Property CellClickAction As Global.Infragistics.Win.UltraWinGrid.CellClickAction
-            Get
-                Return m_objCellClickAction
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.UltraWinGrid.CellClickAction)
-                m_objCellClickAction = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Space between a cell's border and its text, in pixels. Only stored.
         ''' </summary>
         Public Property CellPadding As Integer
-            Get
-                Return m_intCellPadding
-            End Get
-            Set(ByVal value As Integer)
-                m_intCellPadding = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of group-by rows. Only stored.
         ''' </summary>
         Public Property GroupByRowAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objGroupByRowAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objGroupByRowAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the column headers. Setting it applies its text alignment to the
@@ -368,37 +212,16 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' What a click on a column header does. Only stored.
         ''' </summary>
         Public Property HeaderClickAction As Global.Infragistics.Win.UltraWinGrid.HeaderClickAction
-            Get
-                Return m_objHeaderClickAction
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.UltraWinGrid.HeaderClickAction)
-                m_objHeaderClickAction = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Look of the column headers. Only stored.
         ''' </summary>
         Public Property HeaderStyle As Global.Infragistics.Win.HeaderStyle
-            Get
-                Return m_objHeaderStyle
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.HeaderStyle)
-                m_objHeaderStyle = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Appearance of the rows. Only stored.
         ''' </summary>
         Public Property RowAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objRowAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objRowAppearance = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Whether row selectors show at the left of the rows. False hides the DataGridView's row
@@ -418,13 +241,6 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Appearance of the template row for adding rows. Only stored.
         ''' </summary>
         Public Property TemplateAddRowAppearance As Global.Infragistics.Win.Appearance
-            Get
-                Return m_objTemplateAddRowAppearance
-            End Get
-            Set(ByVal value As Global.Infragistics.Win.Appearance)
-                m_objTemplateAddRowAppearance = value
-            End Set
-        End Property
 
     End Class
 
