@@ -3,7 +3,7 @@
 # devices, restart command) inside a private network namespace that has only loopback.
 #   scripts/station.sh start   the station, in run/ (delete run/ to start again from first run)
 #   scripts/station.sh test    the tests
-# Windows open on $DISPLAY; when it is not set, an Xvfb display :95 is started.
+# Windows open on $DISPLAY; when it is not set, an Xvfb display of its own is started.
 set -e
 strRoot=$(cd "$(dirname "$0")/.." && pwd)
 strMode=$1
@@ -53,9 +53,16 @@ if [ "$strMode" = inner-start ] || [ "$strMode" = inner-test ]; then
 fi
 
 if [ -z "$DISPLAY" ]; then
-    Xvfb :95 -screen 0 1280x1024x24 > /dev/null 2>&1 &
-    export DISPLAY=:95
-    sleep 1
+    # Xvfb picks a free display and writes its number once it is ready.
+    strDisplayFile=$(mktemp)
+    Xvfb -displayfd 3 -screen 0 1280x1024x24 3> "$strDisplayFile" > /dev/null 2>&1 &
+    intXvfbPid=$!
+    trap 'kill $intXvfbPid 2>/dev/null; rm -f "$strDisplayFile"' EXIT
+    for intTry in $(seq 1 100); do
+        [ -s "$strDisplayFile" ] && break
+        sleep 0.1
+    done
+    export DISPLAY=":$(head -n 1 "$strDisplayFile")"
 fi
 dotnet build "$strRoot/stubs/SqlServer/SqlServer.vbproj" -nologo -v q
 "$strRoot/stubs/Devices/devices.sh" build
