@@ -104,7 +104,7 @@ Module mdlStart
     ''' <summary>
     ''' True when the database named by g_strConnectionString can be opened.
     ''' </summary>
-    Private Function CanOpenDatabase() As Boolean
+    Friend Function CanOpenDatabase() As Boolean
         Try
             Using conCheck As New SqlClient.SqlConnection(g_strConnectionString)
                 conCheck.Open()

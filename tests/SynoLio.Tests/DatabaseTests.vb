@@ -51,8 +51,7 @@ Public Class DatabaseTests
     <Fact>
     Public Sub EnterpriseSetupCreatesTheDatabaseAndSavesTheConnection()
         UseDatabase()
-        SqlClient.SqlConnection.ClearAllPools()
-        IO.File.Delete(IO.Path.Combine(Environment.GetEnvironmentVariable("SYNOLIO_SQLDATA"), gStrDatabaseName & ".db"))
+        DropDatabase()
         Dim strExpected As String = "Data Source=localhost\CYROFEN;Initial Catalog=KnockingBox;Persist Security Info=True;User ID=sa;Password=secret"
         UiThread.Run(Sub()
                          Using frm As New frmDatabaseEnterprise

@@ -92,8 +92,7 @@ Public Class RestartTests
         Next
         IO.File.WriteAllText(IO.Path.Combine(strDir, "SynoLio.exe.config"),
                              IO.File.ReadAllText("SynoLio.exe.config").Replace("key=""FirstRun"" value=""0""", "key=""FirstRun"" value=""1"""))
-        SqlClient.SqlConnection.ClearAllPools()
-        IO.File.Delete(IO.Path.Combine(Environment.GetEnvironmentVariable("SYNOLIO_SQLDATA"), gStrDatabaseName & ".db"))
+        DropDatabase()
         SetAdamInputs("7F")
         Process.Start("mono", IO.Path.Combine(strDir, "SynoLio.exe"))
         Try

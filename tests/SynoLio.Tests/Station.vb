@@ -10,18 +10,20 @@ Friend Module Station
     ''' </summary>
     Friend Sub UseDatabase()
         LoadSettings()
-        Try
-            Using conCheck As New SqlClient.SqlConnection(g_strConnectionString)
-                conCheck.Open()
-            End Using
-        Catch ex As SqlClient.SqlException
+        If CanOpenDatabase() = False Then
             Dim strError As String = ""
             Dim strConnection As String = ""
             Assert.True(CreateDatabaseForSingle(strError), strError)
             Assert.True(CreateTablesForSingle(strError, strConnection), strError)
             g_strConnectionString = strConnection
             clsAppConfigSettings.WriteSetting("ConnectionString", strConnection)
-        End Try
+        End If
+    End Sub
+
+    ''' <summary>Removes the station's database from the SQL Server stand-in's data folder.</summary>
+    Friend Sub DropDatabase()
+        SqlClient.SqlConnection.ClearAllPools()
+        IO.File.Delete(IO.Path.Combine(Environment.GetEnvironmentVariable("SYNOLIO_SQLDATA"), gStrDatabaseName & ".db"))
     End Sub
 
     ''' <summary>Runs SQL on the station's database and returns the first value.</summary>
