@@ -1,6 +1,7 @@
 -- Creates the station's database. The two file paths below are the preset ones that
 -- CreateDatabaseForSingle and CreateDatabaseForEnterprise swap for the configured DBFilePath and
--- DBLogPath settings.
+-- DBLogPath settings. The name is the DatabaseName setting's; CreateDatabaseForEnterprise puts
+-- the name the operator enters in its place.
 CREATE DATABASE [KnockingBox] ON PRIMARY
 ( NAME = N'KnockingBox', FILENAME = N'C:\Program Files\Microsoft SQL Server\MSSQL\Data\KnockingBox.mdf' )
 LOG ON

@@ -91,9 +91,9 @@ Public Class clsNetwork
 
         dtbIPList.Columns.Add(dtcIPAddress)
 
-        ' Only the first resolved address is used, and its first three octets set the range
+        ' Only the first resolved IPv4 address is used, and its first three octets set the range
         ' scanned.
-        strIPAddress = System.Net.Dns.GetHostAddresses(strServerName)(0).ToString
+        strIPAddress = Array.Find(System.Net.Dns.GetHostAddresses(strServerName), Function(ipResolved) ipResolved.AddressFamily = AddressFamily.InterNetwork).ToString
         strIPAddAry = Split(strIPAddress, ".")
 
         ' Returns Nothing when the server gives no reply within 200 ms.

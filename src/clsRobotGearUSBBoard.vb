@@ -121,13 +121,15 @@ Public Class clsRobotGearUSBBoard
         Dim blnresult As Boolean = False
         Dim intBoardType As Integer = 0
         Dim Ports() As String = clsSerialPortConfigure.GetSerialPortNames()
-        ' With no ports at all, GetSerialPortNames still returns one empty name, hence the empty
-        ' check.
         If Ports.Length = 1 Then
             g_strSerialPortName = Ports(0)
             If Not String.IsNullOrEmpty(g_strSerialPortName) Then
-                initialisePort()
-                intBoardType = GetBoardType()
+                Try
+                    initialisePort()
+                    intBoardType = GetBoardType()
+                Catch ex As Exception
+                    intBoardType = 0
+                End Try
                 Dispose()
             End If
         Else
@@ -136,8 +138,13 @@ Public Class clsRobotGearUSBBoard
             For I As Integer = 0 To Ports.Length - 1
                 g_strSerialPortName = Ports(I)
                 If Not String.IsNullOrEmpty(g_strSerialPortName) Then
-                    initialisePort()
-                    intBoardType = GetBoardType()
+                    ' A port that is busy or missing is passed over.
+                    Try
+                        initialisePort()
+                        intBoardType = GetBoardType()
+                    Catch ex As Exception
+                        intBoardType = 0
+                    End Try
                     Dispose()
                     If intBoardType > 0 Then
                         Exit For
@@ -254,9 +261,9 @@ Public Class clsRobotGearUSBBoard
                 Application.DoEvents()
                 commPort.Write(runcom, 0, 1)
                 Application.DoEvents()
+                Relays = True
             End If
             commPort.Close()
-            Relays = True
         Catch ex As Exception
             Relays = False
         End Try
@@ -275,9 +282,9 @@ Public Class clsRobotGearUSBBoard
                 Application.DoEvents()
                 commPort.Write(runcom, 0, 2)
                 Application.DoEvents()
+                Relays = True
             End If
             commPort.Close()
-            Relays = True
         Catch ex As Exception
             Relays = False
         End Try
@@ -310,9 +317,9 @@ Public Class clsRobotGearUSBBoard
                 commPort.Write(cmdcmd, 0, 1)
                 Application.DoEvents()
                 bytResult = commPort.ReadByte
+                ReadInputChannel = True
             End If
             commPort.Close()
-            ReadInputChannel = True
         Catch ex As Exception
             bytResult1 = "Can not detect relay board."
             ReadInputChannel = False

@@ -59,6 +59,8 @@ Public Class clsScaleSerial
 
             For intCounter = 0 To strAry.Length - 1
 
+                ' An empty setting means no header.
+                If strAry(intCounter) = "" Then Continue For
                 If String.IsNullOrEmpty(g_strSerialScaleHeader) = True Then
                     g_strSerialScaleHeader = Chr(strAry(intCounter))
                 Else

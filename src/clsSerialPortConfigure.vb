@@ -11,7 +11,9 @@ Public Class clsSerialPortConfigure
                 _Result &= "," & Ports
             End If
         Next
-        ' With no ports this returns one empty string, never an empty array.
+        If String.IsNullOrEmpty(_Result) Then
+            Return New String() {}
+        End If
         Return Split(_Result, ",")
     End Function
 End Class

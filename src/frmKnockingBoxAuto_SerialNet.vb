@@ -187,7 +187,7 @@ Public Class frmKnockingBoxAuto_SerialNet
         For intCount = 0 To strNew.Length - 1
             strChar = strNew.Chars(intCount)
             ' Characters to replace with space
-            If strChar >= ChrW(31) AndAlso strChar < ChrW(127) Then
+            If strChar < ChrW(32) OrElse strChar >= ChrW(127) Then
                 strNew.Replace(strChar, " ")
             End If
         Next
@@ -517,6 +517,7 @@ Public Class frmKnockingBoxAuto_SerialNet
                 ControlWarning(True)
                 Dim frmError As New frmNLISException(strAction, strInstruction)
                 frmError.ShowDialog()
+                frmError.Dispose()
                 ControlWarning(False)
                 Call clsDbKNOCKINGBOX.Insert(strNewRFiD, strSex, CShort(strAge), strBloodSample, "", False, True, strAction, strInstruction, Now)
             Else

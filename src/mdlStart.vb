@@ -12,6 +12,8 @@ Module mdlStart
     Public gStrCreateTableFilePath As String
     Public gStrDBFilePath As String
     Public gStrDBLogPath As String
+    ''' <summary>The sa password of the single version's standard CYROFEN instance.</summary>
+    Public g_strSAPassword As String
 
     Public g_strTagPortName As String
     Public g_strTagBaud As String
@@ -83,6 +85,7 @@ Module mdlStart
         gStrCreateTableFilePath = clsAppConfigSettings.ReadSetting("CreateTableFilePath")
         gStrDBFilePath = clsAppConfigSettings.ReadSetting("DBFilePath")
         gStrDBLogPath = clsAppConfigSettings.ReadSetting("DBLogPath")
+        g_strSAPassword = clsAppConfigSettings.ReadSetting("SAPassword")
 
         g_strTagPortName = clsAppConfigSettings.ReadSetting("TagPortName")
         g_strTagBaud = clsAppConfigSettings.ReadSetting("TagBaud")

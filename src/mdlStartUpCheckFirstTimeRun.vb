@@ -47,10 +47,9 @@ Module mdlStartUpCheckFirstTimeRun
                         ElseIf intResult = DialogResult.Yes Then
                             MessageBox.Show("Connection string saved. You must restart program to activate new setting", "Save Connection String", MessageBoxButtons.OK, _
                                             MessageBoxIcon.Information)
-                            ' Application.Run blocks until the restart screen closes. If a message
-                            ' loop is already running on this thread it throws, and the catch
-                            ' below reports it.
-                            Application.Run(New frmRestartScreen())
+                            ' ShowDialog, unlike Application.Run, works when a message loop is
+                            ' already running on this thread. The restart screen ends this process.
+                            Call New frmRestartScreen().ShowDialog()
                             Exit Sub
 
                         End If
@@ -74,7 +73,7 @@ Module mdlStartUpCheckFirstTimeRun
                                     g_strFirstTimeRun = "0"
                                     clsAppConfigSettings.WriteSetting("FirstRun", "0")
                                     MsgBox("Database and Tables Created. You need to exit and restart application to apply new settings !", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Create New Database")
-                                    Application.Run(New frmRestartScreen())
+                                    Call New frmRestartScreen().ShowDialog()
                                 Else
                                     MsgBox("Failed to create Tables !" & vbCrLf & strErrMessage, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Create New Database")
                                 End If
@@ -93,7 +92,7 @@ Module mdlStartUpCheckFirstTimeRun
                                 g_strFirstTimeRun = "0"
                                 clsAppConfigSettings.WriteSetting("FirstRun", "0")
                                 MsgBox("Database and Tables Created. You need to exit and restart application to apply new settings !", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Create New Database")
-                                Application.Run(New frmRestartScreen())
+                                Call New frmRestartScreen().ShowDialog()
 
                             End If
 
@@ -150,9 +149,12 @@ Module mdlStartUpCheckFirstTimeRun
                 End If
             End If
         Catch ex As Exception
-            ' Errors from any dialog, file or SQL step are shown and then swallowed. The caller
-            ' continues even when blnViewOnly is False.
+            ' Errors from any dialog, file or SQL step are shown. When blnViewOnly is False the
+            ' program then exits, as on any other failure here.
             MessageBox.Show("First Time Run Check: " & ex.Message)
+            If blnViewOnly = False Then
+                Process.GetCurrentProcess.Kill()
+            End If
         End Try
 
 
@@ -170,7 +172,7 @@ Module mdlStartUpCheckFirstTimeRun
         Dim strText As String = ""
         ' This connects to master because the database does not exist yet. The database name comes
         ' from the script, not from this string.
-        strConnect = "Data Source=" & Environment.MachineName & "\CYROFEN;Initial Catalog=master;Persist Security Info=True;User ID=sa;Password=YOUR_SA_PASSWORD"
+        strConnect = "Data Source=" & Environment.MachineName & "\CYROFEN;Initial Catalog=master;Persist Security Info=True;User ID=sa;Password=" & g_strSAPassword
 
         Try
             strText = GetFileContents(gStrCreateDBFilePath)
@@ -179,8 +181,8 @@ Module mdlStartUpCheckFirstTimeRun
             If strText.Length > 0 Then
 
                 ' GO is a client batch separator, not T-SQL. Removing it lets the script go in one
-                ' command. Replace is case-sensitive, so scripts must write GO in upper case.
-                strText = strText.Replace("GO", vbCrLf)
+                ' command. Only GO standing alone on its line, in upper case, is removed.
+                strText = Text.RegularExpressions.Regex.Replace(strText, "^\s*GO\s*$", vbCrLf, Text.RegularExpressions.RegexOptions.Multiline)
                 ' The preset file and log paths written in the script are swapped for the
                 ' configured locations.
                 strText = strText.Replace(g_strPresetDBFilePath, gStrDBFilePath)
@@ -213,16 +215,19 @@ Module mdlStartUpCheckFirstTimeRun
 
 
         ' Same steps as the single version, but with the server and login the user entered.
-        strConnect = "Data Source=" & strServer & ";Initial Catalog=master;Persist Security Info=True;User ID=" & strUser & ";Password=" & strPass
+        strConnect = New SqlConnectionStringBuilder With {.DataSource = strServer, .InitialCatalog = "master", .PersistSecurityInfo = True, .UserID = strUser, .Password = strPass}.ConnectionString
 
         Dim strText As String = ""
 
         Try
             strText = GetFileContents(gStrCreateDBFilePath)
             If strText.Length > 0 Then
-                strText = strText.Replace("GO", vbCrLf)
+                strText = Text.RegularExpressions.Regex.Replace(strText, "^\s*GO\s*$", vbCrLf, Text.RegularExpressions.RegexOptions.Multiline)
                 strText = strText.Replace(g_strPresetDBFilePath, gStrDBFilePath)
                 strText = strText.Replace(g_strPresetDBLogPath, gStrDBLogPath)
+                ' The script creates the configured database; the name the user entered takes its
+                ' place, as the tables are then created in that database.
+                strText = strText.Replace("[" & gStrDatabaseName & "]", "[" & strDBName & "]")
 
                 SQLHelper.ExecuteNonQuery(strConnect, CommandType.Text, strText)
             Else
@@ -246,13 +251,13 @@ Module mdlStartUpCheckFirstTimeRun
         Dim strConnect As String
         Dim strText As String = ""
         ' Unlike database creation, this opens the new database itself, so it must already exist.
-        strConnect = "Data Source=" & Environment.MachineName & "\CYROFEN;Initial Catalog=" & gStrDatabaseName & ";Persist Security Info=True;User ID=sa;Password=YOUR_SA_PASSWORD"
+        strConnect = "Data Source=" & Environment.MachineName & "\CYROFEN;Initial Catalog=" & gStrDatabaseName & ";Persist Security Info=True;User ID=sa;Password=" & g_strSAPassword
 
         Try
             strText = GetFileContents(gStrCreateTableFilePath)
             If strText.Length > 0 Then
                 ' The table script needs only GO removed; it contains no file paths.
-                strText = strText.Replace("GO", vbCrLf)
+                strText = Text.RegularExpressions.Regex.Replace(strText, "^\s*GO\s*$", vbCrLf, Text.RegularExpressions.RegexOptions.Multiline)
 
                 SQLHelper.ExecuteNonQuery(strConnect, CommandType.Text, strText)
                 ' ConnectionString is written only on success, so on failure the caller's value is
@@ -277,12 +282,12 @@ Module mdlStartUpCheckFirstTimeRun
         Dim blnResult As Boolean = True
         Dim strConnect As String
         Dim strText As String = ""
-        strConnect = "Data Source=" & strServer & ";Initial Catalog=" & strDBName & ";Persist Security Info=True;User ID=" & strUser & ";Password=" & strPass
+        strConnect = New SqlConnectionStringBuilder With {.DataSource = strServer, .InitialCatalog = strDBName, .PersistSecurityInfo = True, .UserID = strUser, .Password = strPass}.ConnectionString
 
         Try
             strText = GetFileContents(gStrCreateTableFilePath)
             If strText.Length > 0 Then
-                strText = strText.Replace("GO", vbCrLf)
+                strText = Text.RegularExpressions.Regex.Replace(strText, "^\s*GO\s*$", vbCrLf, Text.RegularExpressions.RegexOptions.Multiline)
 
                 SQLHelper.ExecuteNonQuery(strConnect, CommandType.Text, strText)
                 ' ConnectionString is written only on success, so on failure the caller's value is

@@ -50,14 +50,16 @@ Public Class DatabaseTests
 
     <Fact>
     Public Sub EnterpriseSetupCreatesTheDatabaseAndSavesTheConnection()
+        ' A database name other than the script's own.
         UseDatabase()
-        DropDatabase()
-        Dim strExpected As String = "Data Source=localhost\CYROFEN;Initial Catalog=KnockingBox;Persist Security Info=True;User ID=sa;Password=secret"
+        Dim strSaved As String = g_strConnectionString
+        DropDatabase("Enterprise")
+        Dim strExpected As String = "Data Source=localhost\CYROFEN;Initial Catalog=Enterprise;Persist Security Info=True;User ID=sa;Password=secret"
         UiThread.Run(Sub()
                          Using frm As New frmDatabaseEnterprise
                              frm.Show()
                              frm.txtServer.Text = "localhost\CYROFEN"
-                             frm.txtDatabase.Text = "KnockingBox"
+                             frm.txtDatabase.Text = "Enterprise"
                              frm.txtUser.Text = "sa"
                              frm.txtPassword.Text = "secret"
                              frm.btnCreate.PerformClick()
@@ -68,6 +70,8 @@ Public Class DatabaseTests
         Assert.Equal(strExpected, clsAppConfigSettings.ReadSetting("ConnectionString"))
         Assert.Equal("1000", clsDbCONFIG.GetValue("RFiDSerialNumber"))
         Assert.Equal(0, CInt(Query("SELECT COUNT(*) FROM [KNOCKINGBOX]")))
+        g_strConnectionString = strSaved
+        clsAppConfigSettings.WriteSetting("ConnectionString", strSaved)
     End Sub
 
 End Class

@@ -61,6 +61,15 @@ Public Class DeviceTests
                          Finally
                              clsRobotGearUSBBoard.Dispose()
                          End Try
+
+                         ' A board that is not there: nothing is sent or read, and each call says so.
+                         g_strSerialPortName = "COM99"
+                         Assert.ThrowsAny(Of Exception)(Sub() clsRobotGearUSBBoard.initialisePort())
+                         Assert.Equal(0, clsRobotGearUSBBoard.Relays(clsRobotGearUSBBoard.Channels._3, clsRobotGearUSBBoard.Status._On))
+                         Assert.Equal(0, clsRobotGearUSBBoard.Relays(&H81))
+                         Dim bytMissing As Byte
+                         Assert.False(clsRobotGearUSBBoard.ReadInputChannel(clsRobotGearUSBBoard.Channels._1, bytMissing))
+                         clsRobotGearUSBBoard.Dispose()
                      End Sub)
     End Sub
 
@@ -85,10 +94,12 @@ Public Class DeviceTests
         objScale.Dispose()
 
         g_strSerialPortName = "COM99"
-        g_strSerialScaleHeader = "2"
+        ' No header: the terminator is still decoded.
+        g_strSerialScaleHeader = ""
         g_strSerialScaleTerminator = "3"
         Dim objMissing As New clsScaleSerial("Scale")
         objMissing.Initialise()
+        Assert.Equal(ChrW(3), g_strSerialScaleTerminator)
         Assert.False(objMissing.Open())
     End Sub
 

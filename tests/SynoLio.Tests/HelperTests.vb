@@ -17,8 +17,7 @@ Public Class HelperTests
     <Fact>
     Public Sub SerialPortNamesAreListed()
         Dim astrNames() As String = clsSerialPortConfigure.GetSerialPortNames()
-        Assert.Equal(My.Computer.Ports.SerialPortNames.Count = 0, astrNames.Length = 1 AndAlso astrNames(0) = "")
-        Assert.Equal(My.Computer.Ports.SerialPortNames.ToArray(), astrNames.Where(Function(str) str <> "").ToArray())
+        Assert.Equal(My.Computer.Ports.SerialPortNames.ToArray(), astrNames)
     End Sub
 
     <Fact>
@@ -33,9 +32,9 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub CleanStringKeepsOnlyControlAndNonAsciiCharacters()
-        Assert.Equal(ChrW(9) & ChrW(200), frmKnockingBoxAuto_SerialNet.CleanString("A B&nbsp;" & ChrW(9) & "c~" & ChrW(200) & "1"))
-        Assert.Equal("", frmKnockingBoxAuto_SerialNet.CleanString("AU 0000123456789"))
+    Public Sub CleanStringDropsSpacesControlAndNonAsciiCharacters()
+        Assert.Equal("ABc~1", frmKnockingBoxAuto_SerialNet.CleanString("A B&nbsp;" & ChrW(9) & "c~" & ChrW(200) & "1"))
+        Assert.Equal("AU0000123456789", frmKnockingBoxAuto_SerialNet.CleanString("AU 0000123456789" & vbCr))
     End Sub
 
 End Class

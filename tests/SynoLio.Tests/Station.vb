@@ -20,10 +20,10 @@ Friend Module Station
         End If
     End Sub
 
-    ''' <summary>Removes the station's database from the SQL Server stand-in's data folder.</summary>
-    Friend Sub DropDatabase()
+    ''' <summary>Removes the station's database, or the one named, from the SQL Server stand-in's data folder.</summary>
+    Friend Sub DropDatabase(Optional ByVal strName As String = Nothing)
         SqlClient.SqlConnection.ClearAllPools()
-        IO.File.Delete(IO.Path.Combine(Environment.GetEnvironmentVariable("SYNOLIO_SQLDATA"), gStrDatabaseName & ".db"))
+        IO.File.Delete(IO.Path.Combine(Environment.GetEnvironmentVariable("SYNOLIO_SQLDATA"), If(strName, gStrDatabaseName) & ".db"))
     End Sub
 
     ''' <summary>Runs SQL on the station's database and returns the first value.</summary>
