@@ -104,7 +104,8 @@ Friend Module Station
 
     Friend Function FindForm(ByVal strCaption As String) As Form
         For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If frmOpen.Text = strCaption AndAlso frmOpen.Visible Then
+            ' Until its handle exists, Mono runs Invoke on the calling thread.
+            If frmOpen.Text = strCaption AndAlso frmOpen.Visible AndAlso frmOpen.IsHandleCreated Then
                 Return frmOpen
             End If
         Next
