@@ -3,7 +3,6 @@ Imports System.Text.RegularExpressions
 Imports System.Data.SqlClient
 Imports SynoLio.ADAM4050
 Imports SerialNET
-Imports Advantech.Common
 
 Public Class frmKnockingBoxAuto_SerialNet
 
@@ -30,7 +29,7 @@ Public Class frmKnockingBoxAuto_SerialNet
     ''' </summary>
     Private Sub MainCycle()
         Try
-            lblPrompt.Text() = "Waiting for switch..."
+            lblPrompt.Text = "Waiting for switch..."
 
             m_blnExit = False
             txtRFiD.Focus()
@@ -97,7 +96,7 @@ Public Class frmKnockingBoxAuto_SerialNet
                 Exit Sub
             End If
 
-            lblPrompt.Text() = "Switch detected..."
+            lblPrompt.Text = "Switch detected..."
 
             Call ControlGate(False)
 
@@ -270,12 +269,12 @@ Public Class frmKnockingBoxAuto_SerialNet
 
             'Set Stop Bits
             Select Case CInt(g_strTagStopBits)
-                Case CInt("1")
-                    SerialRFIDTag.StopBits = StopBits.[One]
-                Case CInt("2")
+                Case 1
+                    SerialRFIDTag.StopBits = StopBits.One
+                Case 2
                     SerialRFIDTag.StopBits = StopBits.Two
                 Case Else
-                    SerialRFIDTag.StopBits = StopBits.[One]
+                    SerialRFIDTag.StopBits = StopBits.One
             End Select
 
             SerialRFIDTag.StartTrigger = clsAppConfigSettings.ReadSetting("StartTrigger")
@@ -348,11 +347,11 @@ Public Class frmKnockingBoxAuto_SerialNet
     ''' the sleep, and the prompt is cleared afterwards.
     ''' </summary>
     Private Sub ShowPrompt(ByVal strMessage As String)
-        lblPrompt.Text() = strMessage
+        lblPrompt.Text = strMessage
         Application.DoEvents()
         Threading.Thread.Sleep(g_strDisplayTime)
         Application.DoEvents()
-        lblPrompt.Text() = ""
+        lblPrompt.Text = ""
         Application.DoEvents()
     End Sub
 
@@ -368,10 +367,10 @@ Public Class frmKnockingBoxAuto_SerialNet
             m_objAdam4050.InitialiseAdam4050()
             If blnIsOpen = True Then
                 m_objAdam4050.SendIO(intGatePort, True)
-                lblPrompt.Text() = "Gate Open..."
+                lblPrompt.Text = "Gate Open..."
             Else
                 m_objAdam4050.SendIO(intGatePort, False)
-                lblPrompt.Text() = "Gate Closed...Waiting for RFiD..."
+                lblPrompt.Text = "Gate Closed...Waiting for RFiD..."
             End If
 
         Catch ex As Exception
@@ -460,7 +459,7 @@ Public Class frmKnockingBoxAuto_SerialNet
                 Using con As New SqlConnection(g_strConnectionString)
                     Dim cmd As New SqlCommand(strError, con)
                     con.Open()
-                    cmd.Parameters.AddWithValue("@fldNLISExceptionRFID", strReceivedData).Value = strReceivedData
+                    cmd.Parameters.AddWithValue("@fldNLISExceptionRFID", strReceivedData)
 
                     Dim objReader As SqlDataReader
                     objReader = cmd.ExecuteReader()
@@ -483,8 +482,8 @@ Public Class frmKnockingBoxAuto_SerialNet
 
                     con.Open()
 
-                    cmd.Parameters.AddWithValue("@fldNLISTestingstatusCode", strStatusCode).Value = strStatusCode
-                    cmd.Parameters.AddWithValue("@fldNLISTestingProgram", strProgramCode).Value = strProgramCode
+                    cmd.Parameters.AddWithValue("@fldNLISTestingstatusCode", strStatusCode)
+                    cmd.Parameters.AddWithValue("@fldNLISTestingProgram", strProgramCode)
 
                     Dim objReader As SqlDataReader
                     objReader = cmd.ExecuteReader()
@@ -506,10 +505,8 @@ Public Class frmKnockingBoxAuto_SerialNet
 
             strNewRFiD = strReceivedData.Replace(" ", "")
 
-            strSex = ""
             ' The age is always saved as 0; CShort("0") gives 0.
-            strAge = CStr(0)
-            strBloodSample = ""
+            strAge = "0"
 
             ' The warning output stays on while the modal dialog is open. The cycle, and so the
             ' gate, waits until the operator dismisses it.
@@ -651,12 +648,12 @@ Public Class frmKnockingBoxAuto_SerialNet
     ''' </summary>
     Private Sub btnOpenGate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenGate.Click
         ControlGate(True)
-        lblPrompt.Text() = "Gate Open"
+        lblPrompt.Text = "Gate Open"
     End Sub
 
     Private Sub btnCloseGate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCloseGate.Click
         ControlGate(False)
-        lblPrompt.Text() = "Gate Close"
+        lblPrompt.Text = "Gate Close"
     End Sub
 
     Private Sub btnRestart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestart.Click
