@@ -203,21 +203,21 @@ Public Class clsRobotGearUSBBoard
     ''' and the result stays -1.
     ''' </summary>
     Friend Shared Function CheckPower() As Integer
-        Dim test() As Byte = {Asc("]")}
+        Dim bytCommand() As Byte = {Asc("]")}
         CheckPower = -1
-        Dim bytResult As String = ""
+        Dim strResult As String = ""
         Try
             If ConnectSerialPort() Then
                 ' ReadExisting does not wait, so the pauses give the board time to reply.
                 System.Threading.Thread.Sleep(100)
-                commPort.Write(test, 0, 1)
+                commPort.Write(bytCommand, 0, 1)
                 System.Threading.Thread.Sleep(100)
-                bytResult = commPort.ReadExisting
+                strResult = commPort.ReadExisting
 
             End If
             commPort.Close()
-            bytResult = Asc(bytResult)
-            CheckPower = bytResult
+            strResult = Asc(strResult)
+            CheckPower = strResult
         Catch ex As Exception
 
         End Try
@@ -227,39 +227,36 @@ Public Class clsRobotGearUSBBoard
     ''' makes Asc throw, which gives 0.
     ''' </summary>
     Friend Shared Function GetBoardType() As Integer
-        Dim _blRet As Boolean
-        Dim runcom() As Byte = {Asc("Z")}
-        Dim bytResult As String = ""
+        Dim bytCommand() As Byte = {Asc("Z")}
+        Dim strResult As String = ""
         Try
             If ConnectSerialPort() Then
                 System.Threading.Thread.Sleep(100)
-                commPort.Write(runcom, 0, 1)
+                commPort.Write(bytCommand, 0, 1)
                 System.Threading.Thread.Sleep(100)
-                bytResult = commPort.ReadExisting
+                strResult = commPort.ReadExisting
             End If
             commPort.Close()
-            bytResult = Asc(bytResult)
-            _blRet = True
+            strResult = Asc(strResult)
         Catch ex As Exception
-            bytResult = "0"
-            _blRet = False
+            strResult = "0"
         End Try
-        Return bytResult
+        Return strResult
     End Function
     ''' <summary>
     ''' The function is Int32, so True comes back as -1 and False as 0.
     ''' </summary>
     Public Shared Function Relays(ByVal enChannel As Channels, ByVal enStatus As Status) As Int32
-        Dim runcom() As Byte = {Asc("Z")}
+        Dim bytCommand() As Byte = {Asc("Z")}
         Relays = False
         Try
             Select Case enStatus
-                Case clsRobotGearUSBBoard.Status._On : runcom = GetCode(enChannel, True)
-                Case clsRobotGearUSBBoard.Status._Off : runcom = GetCode(enChannel, False)
+                Case clsRobotGearUSBBoard.Status._On : bytCommand = GetCode(enChannel, True)
+                Case clsRobotGearUSBBoard.Status._Off : bytCommand = GetCode(enChannel, False)
             End Select
             If ConnectSerialPort() Then
                 Application.DoEvents()
-                commPort.Write(runcom, 0, 1)
+                commPort.Write(bytCommand, 0, 1)
                 Application.DoEvents()
                 Relays = True
             End If
@@ -273,14 +270,14 @@ Public Class clsRobotGearUSBBoard
     ''' the Byte, and the function returns 0.
     ''' </summary>
     Public Shared Function Relays(ByVal intChannels As Integer) As Int32
-        Dim runcom() As Byte = {0, 0}
+        Dim bytCommand() As Byte = {0, 0}
         Relays = False
         Try
-            runcom(0) = Asc("\")
-            runcom(1) = intChannels
+            bytCommand(0) = Asc("\")
+            bytCommand(1) = intChannels
             If ConnectSerialPort() Then
                 Application.DoEvents()
-                commPort.Write(runcom, 0, 2)
+                commPort.Write(bytCommand, 0, 2)
                 Application.DoEvents()
                 Relays = True
             End If
@@ -308,20 +305,18 @@ Public Class clsRobotGearUSBBoard
     ''' ReadByte waits up to ReadTimeout. With no reply it throws, and the function returns False.
     ''' </summary>
     Public Shared Function ReadInputChannel(ByVal enChannel As Channels, ByRef bytResult As Byte) As Boolean
-        Dim cmdcmd() As Byte = {0}
-        Dim bytResult1 As String = ""
+        Dim bytCommand() As Byte = {0}
         Try
             If ConnectSerialPort() Then
                 Application.DoEvents()
-                cmdcmd = GetInputCode(enChannel)
-                commPort.Write(cmdcmd, 0, 1)
+                bytCommand = GetInputCode(enChannel)
+                commPort.Write(bytCommand, 0, 1)
                 Application.DoEvents()
                 bytResult = commPort.ReadByte
                 ReadInputChannel = True
             End If
             commPort.Close()
         Catch ex As Exception
-            bytResult1 = "Can not detect relay board."
             ReadInputChannel = False
         End Try
     End Function
