@@ -39,11 +39,11 @@ Public Class clsNetwork
 
             aryStrIP = System.Net.Dns.GetHostAddresses(strHostName)
 
-            Dim intIPSecctionCounter As Integer
+            Dim intIPSectionCounter As Integer
 
-            For intIPSecctionCounter = 0 To aryStrIP.Length - 1 Step 1
+            For intIPSectionCounter = 0 To aryStrIP.Length - 1 Step 1
 
-                strResult = aryStrIP(intIPSecctionCounter).ToString
+                strResult = aryStrIP(intIPSectionCounter).ToString
 
                 strResult = Replace(strResult, ".", "")
                 blnIsNumeric = True
@@ -62,7 +62,7 @@ Public Class clsNetwork
 
             ' If no address passed, the counter equals the array length, this index throws, and ""
             ' is returned.
-            strResult = System.Net.Dns.GetHostAddresses(strHostName)(intIPSecctionCounter).ToString
+            strResult = System.Net.Dns.GetHostAddresses(strHostName)(intIPSectionCounter).ToString
             strReturnIPAddress = strResult
 
         Catch ex As Exception
@@ -86,7 +86,7 @@ Public Class clsNetwork
         Dim dtrIPAddress As DataRow
         Dim dstIPAddress As DataSet
 
-        dtcIPAddress.DataType = System.Type.GetType("System.String")
+        dtcIPAddress.DataType = GetType(String)
         dtcIPAddress.ColumnName = "IP Address"
 
         dtbIPList.Columns.Add(dtcIPAddress)

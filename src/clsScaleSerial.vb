@@ -7,7 +7,7 @@ Imports System.IO.Ports
 ''' </summary>
 Public Class clsScaleSerial
 
-    'Raise an event ScaleData to the connected frms
+    'Raise an event SerialData to the connected frms
     Public Event SerialData(ByVal strSerialData As String)
 
     'Declare the global variables to be used within this class here
@@ -44,7 +44,6 @@ Public Class clsScaleSerial
         Dim strAry2() As String
 
         Dim intCounter As Integer
-        Dim strError As String = ""
 
         Try
             'Initialise the Scale Header and terminator here
@@ -118,7 +117,6 @@ Public Class clsScaleSerial
 
         Catch ex As Exception
             ' A failing setting leaves every setting after it unapplied.
-            strError = ex.Message
         End Try
 
     End Sub
