@@ -54,7 +54,7 @@ Partial Class frmKnockingBoxAuto_SerialNet
         Me.SetupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.DatabaseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.DelayTimerToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.DispayToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.DisplayToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.PollingToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.TimeoutToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
         Me.AdamUnitConfigurationToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -258,16 +258,16 @@ Partial Class frmKnockingBoxAuto_SerialNet
         '
         'DelayTimerToolStripMenuItem
         '
-        Me.DelayTimerToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DispayToolStripMenuItem, Me.PollingToolStripMenuItem, Me.TimeoutToolStripMenuItem1})
+        Me.DelayTimerToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DisplayToolStripMenuItem, Me.PollingToolStripMenuItem, Me.TimeoutToolStripMenuItem1})
         Me.DelayTimerToolStripMenuItem.Name = "DelayTimerToolStripMenuItem"
         Me.DelayTimerToolStripMenuItem.Size = New System.Drawing.Size(208, 22)
         Me.DelayTimerToolStripMenuItem.Text = "Timers"
         '
-        'DispayToolStripMenuItem
+        'DisplayToolStripMenuItem
         '
-        Me.DispayToolStripMenuItem.Name = "DispayToolStripMenuItem"
-        Me.DispayToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
-        Me.DispayToolStripMenuItem.Text = "Display"
+        Me.DisplayToolStripMenuItem.Name = "DisplayToolStripMenuItem"
+        Me.DisplayToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
+        Me.DisplayToolStripMenuItem.Text = "Display"
         '
         'PollingToolStripMenuItem
         '
@@ -443,7 +443,7 @@ Partial Class frmKnockingBoxAuto_SerialNet
     Friend WithEvents SetupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DatabaseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DelayTimerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents DispayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DisplayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PollingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TimeoutToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents AdamUnitConfigurationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -583,7 +583,7 @@ Public Class frmKnockingBoxAuto_SerialNet
         Application.Restart()
     End Sub
 
-    Private Sub DispayToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DispayToolStripMenuItem.Click
+    Private Sub DisplayToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DisplayToolStripMenuItem.Click
         Dim strDisplay As String
         strDisplay = InputBox("Enter Display Time (in milli seconds)...", "Display Time", "1")
         ' IsNumeric accepts decimals, and CType rounds half to even, so "2.5" is stored as "2".

@@ -24,7 +24,7 @@ Public Class MenuTests
                                      AnswerPrompt(strCaption, strValue)
                                      frm.Invoke(New Action(AddressOf itmMenu.PerformClick))
                                  End Sub
-                    actSet(frm.DispayToolStripMenuItem, "Display Time", "300")
+                    actSet(frm.DisplayToolStripMenuItem, "Display Time", "300")
                     actSet(frm.PollingToolStripMenuItem, "Polling Time", "150")
                     actSet(frm.TimeoutToolStripMenuItem1, "Timeout Time", "12")
                     actSet(frm.EntrySwitchChannelToolStripMenuItem, "Switch Input Port", "2")
