@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs in which the program restarts. Application.Restart starts this same test command again,
+''' Uses of the program that restart it. Application.Restart starts this same test command again,
 ''' so these run in the test command's second pass (trait Category Restart, no application
 ''' domains), and the run that a restart starts only records its command line and passes.
 ''' </summary>
